@@ -129,9 +129,7 @@ Public Class CysaTo
             PODatePrint.CellStoreBrandName.Text = xmlNode.Attributes("StoreBrandName").Value
             PODatePrint.lblsName.Text = xmlNode.Attributes("StoreBrandName").Value
             If xmlNode.Attributes("Address1").Value <> "" Then
-                If xmlNode.Attributes("Address2").Value <> "" Then
-                    PODatePrint.CellAddress1.Text = xmlNode.Attributes("Address1").Value
-                End If
+                PODatePrint.CellAddress1.Text = xmlNode.Attributes("Address1").Value
             Else
                 PODatePrint.CellAddress1.Text = ""
             End If
@@ -233,7 +231,7 @@ Public Class CysaTo
             parts = date1.Split("-")
             ' Reorders the date to dd-MM-yyyy for the printed PO number cell.
             dateprint = parts(2) & "-" & parts(1) & "-" & parts(0)
-            If ds.Tables(0).Rows(0)("ParentPONumber") IsNot Nothing AndAlso ds.Tables(0).Rows(0)("ParentPONumber") <> 0 AndAlso ds.Tables(0).Rows(0)("ParentPONumber") <> "" Then
+            If ds.Tables(0).Rows(0)("ParentPONumber") IsNot Nothing AndAlso ds.Tables(0).Rows(0)("ParentPONumber") <> "" AndAlso ds.Tables(0).Rows(0)("ParentPONumber") <> 0 Then
                 PODatePrint.CellPONo.Text = Print_TransactionNumber & "-" & ds.Tables(0).Rows(0)("ParentPONumber").ToString + "  / " & dateprint
             Else
                 PODatePrint.CellPONo.Text = Print_TransactionNumber & "  / " & dateprint

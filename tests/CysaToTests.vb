@@ -41,6 +41,13 @@ Public Class CysaToTests
         Assert.Equal({"1100.00", "134.50", "1234.50"}, {R.CellsubTot.Text, R.CellTotVAt.Text, R.cellTotAmt.Text})
         Assert.Equal({"3", "30", "anu", "ravi"}, {R.lblTotItems.Text, R.lblQuantity.Text, R.lblPreparedBy.Text, R.lblCheckedBy.Text})
         Assert.Equal("Amount In Words: One Thousand Two Hundred Thirty Four Rupees and Fifty Paise Only", R.lblAmtInWords.Text)
+        Exec("UPDATE stores SET address2 = NULL")
+        Try
+            R = Print(False)
+        Finally
+            Exec("UPDATE stores SET address2 = 'MG Road'")
+        End Try
+        Assert.Equal({"Door 12", ""}, {R.CellAddress1.Text, R.CellAddress2.Text})
     End Sub
 
     <Fact>
