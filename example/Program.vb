@@ -1,5 +1,3 @@
-Imports System.Web.Hosting
-
 ''' <summary>
 ''' Does the web application's part: hosts ASP.NET in this process for the example's folder and
 ''' sends it one print request. Arguments: store code, date (yyyy-MM-dd), PO number, series and

@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 Namespace Global.Fennoren.Web.Help
     Public Class Helper
         ''' <summary>

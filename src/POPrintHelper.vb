@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 Namespace Global.Fennoren.Web.Util4POPrint
     ''' <summary>
     ''' Reads the saved (Status False) or pending (Status True) copy of the order that the

@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 Namespace Global.Fennoren.Shopaid.Data4Sql
     ''' <summary>
     ''' A row of the setup table, selected by the caller's filter.
