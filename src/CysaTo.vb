@@ -26,29 +26,20 @@ Public Class CysaTo
     Private Print_IsPending As Boolean
 
     Private Con As DbConnection
-    Private Cmd As DbCommand
-    Private ParentFolderName As String
-    Dim ParamTable As Hashtable
-    Private Adp As DbDataAdapter
 
     ''' <summary>
     ''' Returns a filled RPO4CysaTo report. The connection opened here is closed in Finally,
     ''' whether the report is returned or an exception is rethrown.
     ''' </summary>
     Public Function CreatePrint() As Object Implements IPOPrint.CreatePrint
-        Dim SupplierCode As Integer
-        Dim sb As System.Text.StringBuilder
         Dim SupplierName As String = ""
-        Dim sPOPrint As String = ""
         Dim sPOCopyDetail As String
         Dim sPOCopyHeader As String
-        Dim str As String
         Dim newcol As DataColumn
         Dim imgPath As String
         Dim expr As String
         Dim ds2Print As DataSet
         Dim ds As DataSet
-        Dim ActualVat As Double = 0.0
         Dim date1 As String
         Dim PODatePrint As RPO4CysaTo
         Dim parts() As String
@@ -94,9 +85,7 @@ Public Class CysaTo
             ' below resolve against it. Renaming it means changing all of those bindings too.
             ds2Print.Tables(0).TableName = "Products"
 
-            sb = New System.Text.StringBuilder
             SupplierName = Setup.GetClientName(Con)
-            sb.Append(SupplierName + vbNewLine)
 
             ' The logo box stays visible only for one client name. For all other clients it is
             ' hidden, even if a logo is loaded below.
