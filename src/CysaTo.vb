@@ -40,7 +40,6 @@ Public Class CysaTo
         Dim expr As String
         Dim ds2Print As DataSet
         Dim ds As DataSet
-        Dim date1 As String
         Dim PODatePrint As RPO4CysaTo
         Dim parts() As String
         Dim detailsSR As StringReader
@@ -216,8 +215,7 @@ Public Class CysaTo
             If ds.Tables(0).Rows(0)("Remarks") IsNot Nothing Then
                 PODatePrint.cellPORemarks.Text = ds.Tables(0).Rows(0)("Remarks")
             End If
-            date1 = PODate
-            parts = date1.Split("-")
+            parts = PODate.Split("-")
             ' Reorders the date to dd-MM-yyyy for the printed PO number cell.
             dateprint = parts(2) & "-" & parts(1) & "-" & parts(0)
             If ds.Tables(0).Rows(0)("ParentPONumber") IsNot Nothing AndAlso ds.Tables(0).Rows(0)("ParentPONumber") <> "" AndAlso ds.Tables(0).Rows(0)("ParentPONumber") <> 0 Then
@@ -302,9 +300,7 @@ Public Class CysaTo
 
             PODatePrint.lblPreparedBy.Text = ds.Tables(0).Rows(0)("UserName")
             PODatePrint.lblCheckedBy.Text = ds.Tables(0).Rows(0)("ApprovedBY")
-            Dim s As New Setup("Setupid=1", Con)
-            Dim quantity As String
-            Dim ClientName As String = s.Information
+            Dim ClientName As String = New Setup("Setupid=1", Con).Information
             ' The remarks note is filled only for the client names listed here. For other
             ' clients CellNote keeps its designed text.
             If ClientName = "SYLEZO WORLD" Or ClientName = "SYLEZO WORLD RETAIL" Or ClientName = "DALLEVIK HEALTHCARE PVT LTD" Then
@@ -318,8 +314,7 @@ Public Class CysaTo
 
             ' The amount in words is built from the raw TotalAmount value, not from the
             ' formatted total text above.
-            quantity = ds.Tables(0).Rows(0)("TotalAmount").ToString
-            PODatePrint.lblAmtInWords.Text = "Amount In Words: " & Helper.AmountInWords(quantity)
+            PODatePrint.lblAmtInWords.Text = "Amount In Words: " & Helper.AmountInWords(ds.Tables(0).Rows(0)("TotalAmount").ToString)
 
             Return PODatePrint
 
