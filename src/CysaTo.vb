@@ -32,7 +32,7 @@ Public Class CysaTo
     ''' whether the report is returned or an exception is rethrown.
     ''' </summary>
     Public Function CreatePrint() As Object Implements IPOPrint.CreatePrint
-        Dim SupplierName As String = ""
+        Dim LogoClientName As String = ""
         Dim sPOCopyDetail As String
         Dim sPOCopyHeader As String
         Dim newcol As DataColumn
@@ -84,11 +84,11 @@ Public Class CysaTo
             ' below resolve against it. Renaming it means changing all of those bindings too.
             ds2Print.Tables(0).TableName = "Products"
 
-            SupplierName = Setup.GetClientName(Con)
+            LogoClientName = Setup.GetClientName(Con)
 
             ' The logo box stays visible only for one client name. For all other clients it is
             ' hidden, even if a logo is loaded below.
-            If SupplierName <> "Gardenix" Then
+            If LogoClientName <> "Gardenix" Then
                 PODatePrint.XrPictureBox1.Visible = False
             End If
             ' The logo is loaded only when FilePath has been set and the file exists under the
